@@ -230,7 +230,7 @@ Partial Public Class ZalriLiaHandler
 				ERR01(e, e.Column.ColumnName)
 			Case "agua_temperatura_c"
 				ERR01(e, e.Column.ColumnName)
-			Case "código_estación"
+			Case "código_de_la_estación"
 				ERR21(e)
 				ERR01(e, "Aire_Temperatura_C")
 				ERR01(e, "Agua_Temperatura_C")
@@ -496,7 +496,7 @@ Partial Public Class ZalriLiaHandler
 				' Only these tables add a matrix condition. An empty matrix matches only limits
 				' whose matrix is null.
 				Select Case e.Row.Table.TableName
-					Case "Argentina"
+					Case "Argentina", "Pascua"
 						If row.IsNull("código_matriz_de_muestra") OrElse row("código_matriz_de_muestra").ToString.Length = 0 Then
 							theSelect += " and matrix is null"
 						Else

@@ -104,6 +104,7 @@ Partial Public Class ZalriLiaHandler
         AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Lama_Meteorologia").ColumnChanged, AddressOf Check_Lama_Meteorologia
         AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Lag_N_Micromet").ColumnChanged, AddressOf Check_Lag_N_Micromet
         AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Niveles_de_Agua").ColumnChanged, AddressOf Check_Niveles_de_Agua
+        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Resultados_de_Pierina_Historico").ColumnChanged, AddressOf Check_Resultados_de_Pierina_Historico
         ' A failure anywhere below is shown to the user and ends loading. Lists keep whatever was
         ' added before the failure, and the handlers above stay attached.
         Try
