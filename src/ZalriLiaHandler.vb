@@ -134,8 +134,8 @@ Partial Public Class ZalriLiaHandler
                                         Dim alevel As New ActionLevel(action_level)
                                         Dim loc As String = String.Empty
                                         ' The first extra attribute is taken as the location,
-                                        ' whatever its name.
-                                        If CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes.Length > 0 Then
+                                        ' whatever its name. A facet with none has no location.
+                                        If CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes IsNot Nothing AndAlso CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes.Length > 0 Then
                                             loc = CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes(0).Value.Trim()
                                             If loc.Length > 0 Then
                                                 alevel.Location = loc
@@ -154,11 +154,12 @@ Partial Public Class ZalriLiaHandler
                                     ' same form.
                                     Dim cas_rn = CType(facet, XmlSchemaEnumerationFacet).Value.Trim().ToUpper()
                                     If cas_rn.Length = 0 Then Continue For
-                                    For Each att As System.Xml.XmlAttribute In CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes
+                                    For Each att As System.Xml.XmlAttribute In If(CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes, New System.Xml.XmlAttribute() {})
                                         Dim localname = att.LocalName.ToLower()
                                         If localname = "molecular_weight" Then
-                                            ' CDbl parses with the current culture.
-                                            MolWeight = CDbl(att.Value)
+                                            ' The schema writes the weight with a dot, whatever
+                                            ' the current culture.
+                                            MolWeight = Double.Parse(att.Value, Globalization.CultureInfo.InvariantCulture)
                                         ElseIf localname = "anion_or_cation" Then
                                             Type = att.Value
                                         End If
@@ -182,7 +183,7 @@ Partial Public Class ZalriLiaHandler
                                     Dim Type As String = String.Empty
                                     Dim cas_rn = CType(facet, XmlSchemaEnumerationFacet).Value.Trim().ToUpper()
                                     If cas_rn.Length = 0 Then Continue For
-                                    For Each att As System.Xml.XmlAttribute In CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes
+                                    For Each att As System.Xml.XmlAttribute In If(CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes, New System.Xml.XmlAttribute() {})
                                         If att.LocalName.ToLower() = "metal_or_nutrient" Then
                                             Type = att.Value
                                         End If

@@ -8,6 +8,8 @@ Public Class FormatTests
         Dim row As DataRow = host.AddLab(Lab, "valor_del_resultado", "0.3")
         Assert.True(host.Has(row, "valor_del_resultado", EddErrors.WarningLevelExceeded))
         Assert.Equal("Valor_del_resultado debe ser numérico menos cas_rn='COLOR', o 'OLOR'", host.Handler.ErrorMessage(EddErrors.Warn025))
+        Dim commaCulture As New Host(False, Nothing, "fr-FR")
+        Assert.Equal("Valor_del_resultado debe ser numérico menos cas_rn='COLOR', o 'OLOR'", commaCulture.Handler.ErrorMessage(EddErrors.Warn025))
     End Sub
 
     <Fact>
@@ -17,7 +19,9 @@ Public Class FormatTests
         Assert.True(byStation.Has(byStation.AddLab(Lab, "código_de_la_estación", "LN-01", "valor_del_resultado", "0.6"), "valor_del_resultado", EddErrors.WarningLevelExceeded))
         Assert.False(byStation.Has(byStation.AddLab(Lab, "código_de_la_estación", "ZZ-09", "valor_del_resultado", "9"), "valor_del_resultado", EddErrors.WarningLevelExceeded))
 
-        Dim forAll As New Host(True, "<xs:simpleType name=""action_levels""><xs:restriction base=""xs:string""><xs:enumeration value=""LB_LAG_NORTE"" zl:station="""" /><xs:enumeration value=""LB_PIERINA"" zl:station="""" /></xs:restriction></xs:simpleType>")
+        Dim forAll As New Host(True, "<xs:simpleType name=""charge_balance_cas_rn""><xs:restriction base=""xs:string""><xs:enumeration value=""16887-00-6"" /></xs:restriction></xs:simpleType>" &
+            "<xs:simpleType name=""holding_times_cas_rn""><xs:restriction base=""xs:string""><xs:enumeration value=""7440-50-8"" /></xs:restriction></xs:simpleType>" &
+            "<xs:simpleType name=""action_levels""><xs:restriction base=""xs:string""><xs:enumeration value=""LB_LAG_NORTE"" /><xs:enumeration value=""LB_PIERINA"" /></xs:restriction></xs:simpleType>")
         Assert.False(forAll.Has(forAll.AddLab(Lab, "código_de_la_estación", "PZ-01", "valor_del_resultado", "0.3"), "valor_del_resultado", EddErrors.WarningLevelExceeded))
         Assert.True(forAll.Has(forAll.AddLab(Lab, "código_de_la_estación", "ZZ-09", "valor_del_resultado", "0.6"), "valor_del_resultado", EddErrors.WarningLevelExceeded))
     End Sub

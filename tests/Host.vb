@@ -17,8 +17,8 @@ Public Class Host
         New Object() {"LB_ARGENTINA", "57-12-5F_Campo", "N", Nothing, "mg/L", 0.1, Nothing},
         New Object() {"LB_ARGENTINA", "TEMP_A", "N", "WG", "C", 30.0, Nothing}}
 
-    Public Sub New(Optional ByVal database As Boolean = True, Optional ByVal enumTypes As String = Nothing)
-        CultureInfo.CurrentCulture = CultureInfo.InvariantCulture
+    Public Sub New(Optional ByVal database As Boolean = True, Optional ByVal enumTypes As String = Nothing, Optional ByVal culture As String = "")
+        CultureInfo.CurrentCulture = CultureInfo.GetCultureInfo(culture)
         Dim xsd As String = Path.Combine(AppContext.BaseDirectory, "ZalriLia.xsd")
         If enumTypes IsNot Nothing Then
             Dim folder As String = Directory.CreateTempSubdirectory().FullName
