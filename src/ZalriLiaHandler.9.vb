@@ -84,7 +84,9 @@ Partial Public Class ZalriLiaHandler : Inherits EddCustomHandler
                 key.test_type = "INICIAL"
             Case "Pascua"
                 key.analytic_method = "CAMPO"
-                key.analysis_date = GetSampleDate(eddRow)
+                ' A missing or unparsable date or hour leaves MinValue, so the date clause is left out.
+                Dim sampleDate As Object = GetSampleDate(eddRow)
+                If Not IsDBNull(sampleDate) Then key.analysis_date = sampleDate
                 key.fraction = "T"
                 key.test_type = "INICIAL"
             Case Else
@@ -240,6 +242,8 @@ Partial Public Class ZalriLiaHandler : Inherits EddCustomHandler
         Else
             hr = eddRow("hora_minuto").ToString
         End If
+        ' A time before 01:00 may come with fewer than three digits, such as "0" or "30".
+        If hr.Length > 0 Then hr = hr.PadLeft(3, "0"c)
         hr = hr.Substring(0, hr.Length - 2)
         hora = Convert.ToDouble(hr)
 

@@ -23,6 +23,7 @@ Public Class CreateTests
         Dim target As DataRow = host.Efd.Package.Tables("dt_result").NewRow()
         Assert.Equal(70, host.Handler.FindTestID(host.AddLab(Lab), target))
         Assert.Equal(80, host.Handler.FindTestID(host.AddRow("Pascua", "ID_de_Muestra", "P-001", "Fecha_de_Muestreo", "2026-11-10", "Hora", "09:30"), target))
+        Assert.Equal(80, host.Handler.FindTestID(host.AddRow("Pascua", "ID_de_Muestra", "P-001", "Fecha_de_Muestreo", "2026-11-10", "Hora", "9h"), target))
         Assert.Equal(-1, host.Handler.FindSampleID(host.AddLab(Lab, "Codigo_unico_muestra", "S-999"), target))
         Assert.Equal(-1, host.Handler.FindTestID(host.AddLab(Lab, "Codigo_unico_muestra", "S-999"), target))
     End Sub
@@ -60,6 +61,7 @@ Public Class CreateTests
         Assert.Equal(New DateTime(2026, 11, 10, 14, 30, 0), host.Handler.GetMetDate(host.AddRow("Met1", "fecha", "2026-11-10", "hora", "14:30")))
         Assert.Equal(New DateTime(2026, 2, 1, 14, 0, 0), host.Handler.GetJulianDate(host.AddRow("Lama_Multiparametro", "año", "2026", "dia_juliano", "32", "hora", "1430")))
         Assert.Equal(New DateTime(2026, 2, 1, 9, 0, 0), host.Handler.GetJulianDate(host.AddRow("Lama_Meteorologia", "año", "2026", "dia_juliano", "32", "hora_minuto", "930")))
+        Assert.Equal(New DateTime(2026, 2, 1, 0, 0, 0), host.Handler.GetJulianDate(host.AddRow("Lama_Meteorologia", "año", "2026", "dia_juliano", "32", "hora_minuto", "30")))
     End Sub
 
     <Fact>
