@@ -4,9 +4,6 @@ Imports System.Text
 
 Partial Public Class ZalriLiaHandler : Inherits EddCustomHandler
 
-#Region "Member Variables"
-#End Region
-
 #Region "Overridden EventHandlers"
     Private Sub UpdateRowCells(ByVal sender As Object, ByVal e As Object, ByVal edp As Object)
         ' This only does work after a check has set one of the flags. All three collections must

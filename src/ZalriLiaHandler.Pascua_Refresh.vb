@@ -1,6 +1,5 @@
 Imports EarthSoft.Common
 Imports EarthSoft.EDP
-Imports EarthSoft.EDP.Extensions
 
 Partial Public Class ZalriLiaHandler
     Inherits EddCustomHandler

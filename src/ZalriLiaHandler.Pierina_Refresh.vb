@@ -1,4 +1,4 @@
-Imports EarthSoft.EDP, EarthSoft.Common, System.Text.RegularExpressions
+Imports EarthSoft.EDP, EarthSoft.Common
 
 Partial Public Class ZalriLiaHandler
     Inherits EarthSoft.EDP.EddCustomHandler

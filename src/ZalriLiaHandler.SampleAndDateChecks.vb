@@ -1,5 +1,4 @@
 Imports EarthSoft.EDP
-Imports EarthSoft.Common.Utility
 Imports System.Data
 Imports System.Collections.Generic
 

@@ -572,12 +572,4 @@ Partial Public Class ZalriLiaHandler
 
 #End Region
 
-#Region "TABLE CHECKS"
-
-#End Region
-
-#Region "DUPLICATE CHECKS"
-
-#End Region
-
 End Class
