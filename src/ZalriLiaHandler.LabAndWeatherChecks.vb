@@ -68,7 +68,7 @@ Partial Public Class ZalriLiaHandler
                         End If
 
                         ' Only the first matching row is used; any further matches are ignored.
-                        Dim result() As DataRow = ds_ActionLevels.Tables("dt_action_level_parameter").[Select](filtro)
+                        Dim result() As DataRow = ds_ActionLevels.Tables("dt_action_level_parameter").Select(filtro)
                         If result.Length > 0 Then
                             Dim action_level_parameter As DataRow = result(0)
                             Dim target_unit As String = action_level_parameter("unit").ToString
@@ -77,7 +77,7 @@ Partial Public Class ZalriLiaHandler
                             ' comparison.
                             If Not unit = target_unit Then
                                 Dim conversionFilter As String = String.Format("reported_unit='{0}' and target_unit='{1}'", unit.Replace("'", "''"), action_level_parameter("unit").ToString.Replace("'", "''"))
-                                Dim result2() As DataRow = ds_ActionLevels.Tables("rt_unit_conversion_factor").[Select](conversionFilter)
+                                Dim result2() As DataRow = ds_ActionLevels.Tables("rt_unit_conversion_factor").Select(conversionFilter)
                                 If result2.Length > 0 Then
                                     'found a conversion factor
                                     Dim conversionFactor As Double = Double.Parse(result2(0)("conversion_factor").ToString)
@@ -191,7 +191,7 @@ Partial Public Class ZalriLiaHandler
                         Dim dupcodeprim As String = row("Codigo_madre_muestra").ToString.ToUpper
                         ' The parent must share the CAS number, lab method and fraction. Only the
                         ' first match is used.
-                        Dim resultsupp() As DataRow = e.Row.Table.[Select](String.Format("Codigo_unico_muestra='{0}' and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", _
+                        Dim resultsupp() As DataRow = e.Row.Table.Select(String.Format("Codigo_unico_muestra='{0}' and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", _
                                                                                           dupcodeprim.Replace("'", "''"), row("Cas_Rn").ToString.Replace("'", "''"), row("Nombre_De_Método_Anl_De_Laboratorio").ToString.Replace("'", "''"), row("Total_O_Disuelto").ToString.Replace("'", "''")))
                         '^^ "Lookup" for the other sample in the DUPLICATE PAIR...
                         If resultsupp.Length > 0 Then
@@ -255,7 +255,7 @@ Partial Public Class ZalriLiaHandler
                     Dim dupcodesecond As String = row("Codigo_unico_muestra").ToString
                     ' The column name contains a space and parentheses, so the Select expression
                     ' needs it in brackets.
-                    Dim resultsupp() As DataRow = e.Row.Table.[Select](String.Format("Codigo_madre_muestra='{0}' and ([Tipo_muestra (N/B/D)]='DL' or [Tipo_muestra (N/B/D)]='DC') and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", dupcodesecond.Replace("'", "''"), row("Cas_Rn").ToString.Replace("'", "''"), row("Nombre_De_Método_Anl_De_Laboratorio").ToString.Replace("'", "''"), row("Total_O_Disuelto").ToString.Replace("'", "''")))
+                    Dim resultsupp() As DataRow = e.Row.Table.Select(String.Format("Codigo_madre_muestra='{0}' and ([Tipo_muestra (N/B/D)]='DL' or [Tipo_muestra (N/B/D)]='DC') and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", dupcodesecond.Replace("'", "''"), row("Cas_Rn").ToString.Replace("'", "''"), row("Nombre_De_Método_Anl_De_Laboratorio").ToString.Replace("'", "''"), row("Total_O_Disuelto").ToString.Replace("'", "''")))
                     '^^ "Lookup" for the other sample in the DUPLICATE PAIR...
                     If resultsupp.Length > 0 Then
                         If Double.TryParse(resultsupp(0)("Valor_Del_Resultado").ToString, dupsecondvalue) Then
@@ -333,7 +333,7 @@ Partial Public Class ZalriLiaHandler
             End Select
             ' Line<> excludes the row itself. Line is inserted unquoted, so it must be numeric.
             ' The lookup runs on Resultados_de_Laboratorio, not on e.Row.Table.
-            Dim totalordissolved_rows() As DataRow = Resultados_de_Laboratorio.[Select](String.Format("Codigo_unico_muestra='{0}' and cas_rn='{1}' and total_o_disuelto='{2}' and Line<>{3}", _row("Codigo_unico_muestra").ToString.Replace("'", "''"), _row("cas_rn").ToString.Replace("'", "''"), reversetotalordissolved, _row("Line")))
+            Dim totalordissolved_rows() As DataRow = Resultados_de_Laboratorio.Select(String.Format("Codigo_unico_muestra='{0}' and cas_rn='{1}' and total_o_disuelto='{2}' and Line<>{3}", _row("Codigo_unico_muestra").ToString.Replace("'", "''"), _row("cas_rn").ToString.Replace("'", "''"), reversetotalordissolved, _row("Line")))
             If totalordissolved_rows.Length > 0 Then
                 Dim TotalRow As DataRow
                 Dim DissolvedRow As DataRow
@@ -399,7 +399,7 @@ Partial Public Class ZalriLiaHandler
             If Not _Efd.package.Connection Is Nothing AndAlso Not row.IsNull("Cas_Rn") AndAlso HoldingTimesCasRn.ContainsKey(row("Cas_Rn").ToString.ToUpper) AndAlso DateTime.TryParse(row("fecha_de_análisis").ToString, AnalDate) AndAlso DateTime.TryParse(row("fecha_hora_de_muestreo").ToString, SampledDate) Then
                 ' The category is compared in upper case, so "metal" and "Metal" both select
                 ' METAL.
-                Dim valueCellRef As String = HoldingTimesCasRn(row("Cas_Rn").ToString.ToUpper).ToString.ToUpper
+                Dim valueCellRef As String = HoldingTimesCasRn(row("Cas_Rn").ToString.ToUpper).ToUpper
                 Select Case valueCellRef
                     Case "METAL"
                         ' TotalDays is fractional: 180.5 days is flagged, while exactly 180 is
@@ -490,18 +490,18 @@ Partial Public Class ZalriLiaHandler
                 If value < -10 OrElse value > 40 Then
                     Err.Parse(e.Row.GetColumnError(e.Column))
                     If Not Err.HasErrors(Err.ToString) Then
-                        AddError(e.Row, e.Row.Table.Columns(e.Column.ColumnName), EarthSoft.EDP.EddErrors.ValueOutOfRange)
+                        AddError(e.Row, e.Column, EarthSoft.EDP.EddErrors.ValueOutOfRange)
                     Else
-                        RemoveError(e.Row, e.Row.Table.Columns(e.Column.ColumnName), EarthSoft.EDP.EddErrors.ValueOutOfRange)
+                        RemoveError(e.Row, e.Column, EarthSoft.EDP.EddErrors.ValueOutOfRange)
                     End If
                 Else
-                    RemoveError(e.Row, e.Row.Table.Columns(e.Column.ColumnName), EarthSoft.EDP.EddErrors.ValueOutOfRange)
+                    RemoveError(e.Row, e.Column, EarthSoft.EDP.EddErrors.ValueOutOfRange)
                 End If
             Else
-                RemoveError(e.Row, e.Row.Table.Columns(e.Column.ColumnName), EarthSoft.EDP.EddErrors.ValueOutOfRange)
+                RemoveError(e.Row, e.Column, EarthSoft.EDP.EddErrors.ValueOutOfRange)
             End If
         Else
-            RemoveError(e.Row, e.Row.Table.Columns(e.Column.ColumnName), EarthSoft.EDP.EddErrors.ValueOutOfRange)
+            RemoveError(e.Row, e.Column, EarthSoft.EDP.EddErrors.ValueOutOfRange)
         End If
         row = Nothing
     End Sub

@@ -5,7 +5,7 @@ Partial Public Class ZalriLiaHandler
     ''' Parameters are typed Object, so every member call here is resolved at run time, and a
     ''' misspelled member fails only when this runs.
     ''' </summary>
-    Private Sub Lag_Norte_Refresh(sender As [Object], e As [Object], edp As [Object])
+    Private Sub Lag_Norte_Refresh(sender As Object, e As Object, edp As Object)
         ' The key is lowercased, so each Case label must be all lowercase and match accents and
         ' spaces exactly, or the change re-checks nothing.
         Select Case e.Cell.Column.Key.ToString.ToLower

@@ -48,7 +48,7 @@ Partial Public Class ZalriLiaHandler
                 Dim datasetAux As DataSet
                 ' Single quotes are doubled so a value such as O'Brien stays one string literal in
                 ' the filter and in the query.
-                Dim dt() As DataRow = CType(_Efd.package, DataSet).Tables("dt_location").Select(String.Format("facility_id={0} and sys_loc_code='{1}'", facid, LocationId.Replace("'", "''")))
+                Dim dt() As DataRow = _Efd.Package.Tables("dt_location").Select(String.Format("facility_id={0} and sys_loc_code='{1}'", facid, LocationId.Replace("'", "''")))
                 ' A match in the package table clears the error but does not end the check; the
                 ' database query below still runs and its result sets the final state.
                 If (dt.Length > 0) Then
@@ -86,8 +86,8 @@ Partial Public Class ZalriLiaHandler
     ' Error 24: nombre quimico asociado a número de registro de resumen  químico 
     Private Sub ERR24(ByVal e As System.Data.DataColumnChangeEventArgs)
         Dim row As DataRow = e.Row
-        If Not row.IsNull("cas_rn") AndAlso Not row.IsNull("nómbre_quimico") AndAlso CType(_Efd.package, DataSet).Tables.Contains("rt_analyte") Then
-            If CType(_Efd.package, DataSet).Tables("rt_analyte").Select(String.Format("cas_rn='{0}' and chemical_name='{1}'", row.Item("cas_rn").ToString.Replace("'", "''"), row.Item("nómbre_quimico").ToString.Replace("'", "''"))).Length > 0 Then
+        If Not row.IsNull("cas_rn") AndAlso Not row.IsNull("nómbre_quimico") AndAlso _Efd.Package.Tables.Contains("rt_analyte") Then
+            If _Efd.Package.Tables("rt_analyte").Select(String.Format("cas_rn='{0}' and chemical_name='{1}'", row.Item("cas_rn").ToString.Replace("'", "''"), row.Item("nómbre_quimico").ToString.Replace("'", "''"))).Length > 0 Then
                 RemoveError(e.Row, e.Row.Table.Columns("nómbre_quimico"), EddErrors.Err24)
             Else
                 'si no tiene agregado algún error, agrega error 
@@ -242,7 +242,7 @@ Partial Public Class ZalriLiaHandler
     End Sub
 
     Private Function GetDatabaseSample(ByVal sample_code As String) As DataTable
-        Dim q As String = String.Format("select * from dt_sample where facility_id = {1} and sys_sample_code = '{0}'", sample_code.ToString.Replace("'", "''"), _Efd.package.Connection.FacilityId)
+        Dim q As String = String.Format("select * from dt_sample where facility_id = {1} and sys_sample_code = '{0}'", sample_code.Replace("'", "''"), _Efd.package.Connection.FacilityId)
         Dim datasetAux As New DataSet
 
         _Efd.package.Connection.Fill(datasetAux, "sample", q)
@@ -298,12 +298,10 @@ Partial Public Class ZalriLiaHandler
     ''' </summary>
     Private Function CompareSampleDates(ByVal eddRow As System.Data.DataRow, ByVal dbDate As Object) As Boolean
 
-        Dim row As DataRow = eddRow
-
         Dim dateF As DateTime ' timestamp de la db
         Dim dateCustom As DateTime ' timestamp del SDG
 
-        If row.IsNull("fecha_hora_de_muestreo") Then
+        If eddRow.IsNull("fecha_hora_de_muestreo") Then
             Return (dbDate Is Nothing OrElse TypeOf dbDate Is System.DBNull)
         Else
             If dbDate Is Nothing OrElse TypeOf dbDate Is System.DBNull Then
@@ -442,8 +440,7 @@ Partial Public Class ZalriLiaHandler
         Try
             Dim colprops As PropertyCollection = targetRow.Table.DataSet.Tables("dt_test").Columns("test_surrogate_key").ExtendedProperties
             Dim index As Integer = colprops.Item("next")
-            Dim tbname As String = targetRow.Table.TableName.ToLower
-            Select Case tbname
+            Select Case targetRow.Table.TableName.ToLower
                 Case "dt_test"
                     colprops.Item("next") = index + 1
                 Case "dt_test_batch_assign", "dt_result"

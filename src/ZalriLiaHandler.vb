@@ -81,30 +81,29 @@ Partial Public Class ZalriLiaHandler
     ''' </summary>
     Public Overrides Sub AddDataHandlers(ByRef Efd As EddFormatDefinition)
         _Efd = Efd
-        ' The cast requires the format definition to be a DataSet.
-        Resultados_de_Laboratorio = DirectCast(Efd, System.Data.DataSet).Tables("Resultados_de_Laboratorio")
-        Resultados_de_Laboratorio_X = DirectCast(Efd, System.Data.DataSet).Tables("Resultados_de_Laboratorio_X")
-        Pierina = DirectCast(Efd, System.Data.DataSet).Tables("Pierina")
-        Lag_Norte = DirectCast(Efd, System.Data.DataSet).Tables("Lag_Norte")
+        Resultados_de_Laboratorio = Efd.Tables("Resultados_de_Laboratorio")
+        Resultados_de_Laboratorio_X = Efd.Tables("Resultados_de_Laboratorio_X")
+        Pierina = Efd.Tables("Pierina")
+        Lag_Norte = Efd.Tables("Lag_Norte")
         ' Both lab-result tables share one handler, so any state it keeps is shared between them.
         AddHandler Resultados_de_Laboratorio.ColumnChanged, AddressOf Check_Resultados_de_Laboratorio
         AddHandler Resultados_de_Laboratorio_X.ColumnChanged, AddressOf Check_Resultados_de_Laboratorio
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Estaciónes").ColumnChanged, AddressOf Check_Estaciónes
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Argentina").ColumnChanged, AddressOf Check_Argentina
+        AddHandler _Efd.Tables("Estaciónes").ColumnChanged, AddressOf Check_Estaciónes
+        AddHandler _Efd.Tables("Argentina").ColumnChanged, AddressOf Check_Argentina
         AddHandler Pierina.ColumnChanged, AddressOf Check_Pierina
         AddHandler Lag_Norte.ColumnChanged, AddressOf Check_Lag_Norte
 
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Met1").ColumnChanged, AddressOf Check_Met1
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("CR10X").ColumnChanged, AddressOf Check_CR10X
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Pascua").ColumnChanged, AddressOf Check_Pascua
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Lama_Multiparametro").ColumnChanged, AddressOf Check_Lama_Multiparametro
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Lama_Multiparam2").ColumnChanged, AddressOf Check_Lama_Multiparam2
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Datos_de_Estación").ColumnChanged, AddressOf Check_Datos_de_Estación
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Purgado_pozos").ColumnChanged, AddressOf Check_Purgado_pozos
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Lama_Meteorologia").ColumnChanged, AddressOf Check_Lama_Meteorologia
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Lag_N_Micromet").ColumnChanged, AddressOf Check_Lag_N_Micromet
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Niveles_de_Agua").ColumnChanged, AddressOf Check_Niveles_de_Agua
-        AddHandler DirectCast(_Efd, System.Data.DataSet).Tables("Resultados_de_Pierina_Historico").ColumnChanged, AddressOf Check_Resultados_de_Pierina_Historico
+        AddHandler _Efd.Tables("Met1").ColumnChanged, AddressOf Check_Met1
+        AddHandler _Efd.Tables("CR10X").ColumnChanged, AddressOf Check_CR10X
+        AddHandler _Efd.Tables("Pascua").ColumnChanged, AddressOf Check_Pascua
+        AddHandler _Efd.Tables("Lama_Multiparametro").ColumnChanged, AddressOf Check_Lama_Multiparametro
+        AddHandler _Efd.Tables("Lama_Multiparam2").ColumnChanged, AddressOf Check_Lama_Multiparam2
+        AddHandler _Efd.Tables("Datos_de_Estación").ColumnChanged, AddressOf Check_Datos_de_Estación
+        AddHandler _Efd.Tables("Purgado_pozos").ColumnChanged, AddressOf Check_Purgado_pozos
+        AddHandler _Efd.Tables("Lama_Meteorologia").ColumnChanged, AddressOf Check_Lama_Meteorologia
+        AddHandler _Efd.Tables("Lag_N_Micromet").ColumnChanged, AddressOf Check_Lag_N_Micromet
+        AddHandler _Efd.Tables("Niveles_de_Agua").ColumnChanged, AddressOf Check_Niveles_de_Agua
+        AddHandler _Efd.Tables("Resultados_de_Pierina_Historico").ColumnChanged, AddressOf Check_Resultados_de_Pierina_Historico
         ' A failure anywhere below is shown to the user and ends loading. Lists keep whatever was
         ' added before the failure, and the handlers above stay attached.
         Try
@@ -128,7 +127,7 @@ Partial Public Class ZalriLiaHandler
                         If Xs = "action_levels" Then
                             For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
                                 ' Only enumeration facets are used. Other facet kinds are skipped.
-                                If facet.GetType().Name = "XmlSchemaEnumerationFacet" Then
+                                If TypeOf facet Is XmlSchemaEnumerationFacet Then
                                     Dim action_level As String = CType(facet, XmlSchemaEnumerationFacet).Value.Trim()
                                     If Not action_level.Length = 0 Then
                                         Dim alevel As New ActionLevel(action_level)
@@ -147,19 +146,19 @@ Partial Public Class ZalriLiaHandler
                             Next
                         ElseIf Xs.ToLower() = "charge_balance_cas_rn" Then
                             For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
-                                If facet.GetType().Name = "XmlSchemaEnumerationFacet" Then
+                                If TypeOf facet Is XmlSchemaEnumerationFacet Then
                                     Dim Type As String = String.Empty
                                     Dim MolWeight As Double = 0
                                     ' Keys are trimmed and upper-cased, so lookups must use the
                                     ' same form.
                                     Dim cas_rn = CType(facet, XmlSchemaEnumerationFacet).Value.Trim().ToUpper()
                                     If cas_rn.Length = 0 Then Continue For
-                                    For Each att As System.Xml.XmlAttribute In If(CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes, New System.Xml.XmlAttribute() {})
+                                    For Each att As XmlAttribute In If(CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes, New XmlAttribute() {})
                                         Dim localname = att.LocalName.ToLower()
                                         If localname = "molecular_weight" Then
                                             ' The schema writes the weight with a dot, whatever
                                             ' the current culture.
-                                            MolWeight = Double.Parse(att.Value, Globalization.CultureInfo.InvariantCulture)
+                                            MolWeight = Double.Parse(att.Value, CultureInfo.InvariantCulture)
                                         ElseIf localname = "anion_or_cation" Then
                                             Type = att.Value
                                         End If
@@ -179,11 +178,11 @@ Partial Public Class ZalriLiaHandler
                             Next
                         ElseIf Xs.ToLower() = "holding_times_cas_rn" Then
                             For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
-                                If facet.GetType().Name = "XmlSchemaEnumerationFacet" Then
+                                If TypeOf facet Is XmlSchemaEnumerationFacet Then
                                     Dim Type As String = String.Empty
                                     Dim cas_rn = CType(facet, XmlSchemaEnumerationFacet).Value.Trim().ToUpper()
                                     If cas_rn.Length = 0 Then Continue For
-                                    For Each att As System.Xml.XmlAttribute In If(CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes, New System.Xml.XmlAttribute() {})
+                                    For Each att As XmlAttribute In If(CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes, New XmlAttribute() {})
                                         If att.LocalName.ToLower() = "metal_or_nutrient" Then
                                             Type = att.Value
                                         End If
@@ -200,7 +199,7 @@ Partial Public Class ZalriLiaHandler
                             Next
                         ElseIf Xs.ToLower() = "cas_rn_for_text_results" Then
                             For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
-                                If facet.GetType().Name = "XmlSchemaEnumerationFacet" Then
+                                If TypeOf facet Is XmlSchemaEnumerationFacet Then
                                     Dim cas_rn = CType(facet, XmlSchemaEnumerationFacet).Value.Trim().ToUpper()
                                     ' Unlike the dictionaries, repeats are skipped here instead of
                                     ' throwing.
