@@ -4,20 +4,20 @@ Imports System.Text
 
 Partial Public Class ZalriLiaHandler : Inherits EddCustomHandler
 
-#Region "Overridden EventHandlers"
+#Region "Row Refresh"
     Private Sub UpdateRowCells(ByVal sender As Object, ByVal e As Object, ByVal edp As Object)
         ' This only does work after a check has set one of the flags. All three collections must
         ' be non-null at that point, because each row is tested against all of them.
         If (UpdateCells_ERR06 OrElse UpdateCells_ERR05 OrElse UpdateCells_ERR04) Then
-            Dim row As Integer
+            Dim index As Integer
             ' The grid is reached through late binding on e, so these member names are only
             ' resolved at run time.
-            For row = 0 To e.cell.row.band.layout.grid.rows.count - 1
-                Dim key As Integer = e.Cell.Row.Band.Layout.Grid.Rows(row).Cells("Line").Value
+            For index = 0 To e.cell.row.band.layout.grid.rows.count - 1
+                Dim key As Integer = e.Cell.Row.Band.Layout.Grid.Rows(index).Cells("Line").Value
                 If (TotalAndDissolved.Contains(key) OrElse AnionAndCationRows.ContainsKey(key) OrElse DuplicateSample.Contains(key)) Then
                     ' The result cell is passed back through AfterCellUpdate, so flagged rows are
                     ' validated again.
-                    edp.AfterCellUpdate(sender, e.Cell.Row.Band.Layout.Grid.Rows(row).Cells("Valor_Del_Resultado"))
+                    edp.AfterCellUpdate(sender, e.Cell.Row.Band.Layout.Grid.Rows(index).Cells("Valor_Del_Resultado"))
                 End If
             Next
             ' The flags are cleared only after the loop, so a later call does nothing until a

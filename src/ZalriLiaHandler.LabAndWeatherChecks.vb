@@ -24,16 +24,16 @@ Partial Public Class ZalriLiaHandler
                         Dim unit As String = row("unidad_de_resultado").ToString.Trim
 
                         Dim SampledLocation As String = row("código_de_la_estación").ToString.Trim
-                        Dim IsSampleLocationEmpty As Boolean = False
-                        ' IsSampleLocationEmpty becomes True when the first action level has a
+                        Dim UseSampledLocation As Boolean = False
+                        ' UseSampledLocation becomes True when the first action level has a
                         ' non-blank Location. In that case the level is chosen per station;
                         ' otherwise the first entry's Code applies to every row.
                         If actionLevelsList.Item(0).Location IsNot Nothing AndAlso Not actionLevelsList.Item(0).Location.Trim = String.Empty Then
-                            IsSampleLocationEmpty = True
+                            UseSampledLocation = True
                         End If
                         Dim ControlLevelCode As String = String.Empty
 
-                        If IsSampleLocationEmpty = True Then
+                        If UseSampledLocation = True Then
                             If Not SampledLocation = String.Empty Then
                                 For Each item As ActionLevel In actionLevelsList
                                     ' The match ignores case, and the first entry for the station
@@ -68,19 +68,19 @@ Partial Public Class ZalriLiaHandler
                         End If
 
                         ' Only the first matching row is used; any further matches are ignored.
-                        Dim result() As DataRow = ds_ActionLevels.Tables("dt_action_level_parameter").Select(filtro)
-                        If result.Length > 0 Then
-                            Dim action_level_parameter As DataRow = result(0)
+                        Dim levelRows() As DataRow = ds_ActionLevels.Tables("dt_action_level_parameter").Select(filtro)
+                        If levelRows.Length > 0 Then
+                            Dim action_level_parameter As DataRow = levelRows(0)
                             Dim target_unit As String = action_level_parameter("unit").ToString
                             ' Unit names are compared exactly, including case. With a factor of
                             ' 1000, for example, a result of 0.05 becomes 50 before the
                             ' comparison.
                             If Not unit = target_unit Then
                                 Dim conversionFilter As String = String.Format("reported_unit='{0}' and target_unit='{1}'", unit.Replace("'", "''"), action_level_parameter("unit").ToString.Replace("'", "''"))
-                                Dim result2() As DataRow = ds_ActionLevels.Tables("rt_unit_conversion_factor").Select(conversionFilter)
-                                If result2.Length > 0 Then
+                                Dim factorRows() As DataRow = ds_ActionLevels.Tables("rt_unit_conversion_factor").Select(conversionFilter)
+                                If factorRows.Length > 0 Then
                                     'found a conversion factor
-                                    Dim conversionFactor As Double = Double.Parse(result2(0)("conversion_factor").ToString)
+                                    Dim conversionFactor As Double = Double.Parse(factorRows(0)("conversion_factor").ToString)
                                     value = value * conversionFactor
                                 Else
                                     RemoveError(e.Row, e.Row.Table.Columns("valor_del_resultado"), EarthSoft.EDP.EddErrors.WarningLevelExceeded)
@@ -191,16 +191,16 @@ Partial Public Class ZalriLiaHandler
                         Dim dupcodeprim As String = row("Codigo_madre_muestra").ToString.ToUpper
                         ' The parent must share the CAS number, lab method and fraction. Only the
                         ' first match is used.
-                        Dim resultsupp() As DataRow = e.Row.Table.Select(String.Format("Codigo_unico_muestra='{0}' and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", _
+                        Dim pairRows() As DataRow = e.Row.Table.Select(String.Format("Codigo_unico_muestra='{0}' and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", _
                                                                                           dupcodeprim.Replace("'", "''"), row("Cas_Rn").ToString.Replace("'", "''"), row("Nombre_De_Método_Anl_De_Laboratorio").ToString.Replace("'", "''"), row("Total_O_Disuelto").ToString.Replace("'", "''")))
                         '^^ "Lookup" for the other sample in the DUPLICATE PAIR...
-                        If resultsupp.Length > 0 Then
-                            If Double.TryParse(resultsupp(0)("Valor_Del_Resultado").ToString, dupsecondvalue) Then
+                        If pairRows.Length > 0 Then
+                            If Double.TryParse(pairRows(0)("Valor_Del_Resultado").ToString, dupsecondvalue) Then
                                 ' Units are compared ignoring case. A pair in different units is
                                 ' not compared, and the flags on both rows are cleared.
-                                If row("Unidad_De_Resultado").ToString.ToUpper = resultsupp(0)("Unidad_De_Resultado").ToString.ToUpper Then
+                                If row("Unidad_De_Resultado").ToString.ToUpper = pairRows(0)("Unidad_De_Resultado").ToString.ToUpper Then
                                     UpdateCells_ERR04 = True
-                                    DuplicateSample.Add(resultsupp(0)("Line"))
+                                    DuplicateSample.Add(pairRows(0)("Line"))
                                     DuplicateSample.Add(row("Line"))
                                     UpdateCells_ERR04 = True
                                     ' Relative difference as a percentage of the pair's sum. For
@@ -216,24 +216,24 @@ Partial Public Class ZalriLiaHandler
                                         Err.Parse(e.Row.GetColumnError(e.Row.Table.Columns("Valor_Del_Resultado")))
                                         If Not Err.HasErrors(Err.ToString) Then
                                             AddError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                            AddError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                            AddError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                                         Else
                                             RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                            RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                            RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                                         End If
                                     Else
                                         RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                        RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                        RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                                     End If
                                 Else
                                     'disable
                                     RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                    RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                    RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                                 End If
                             Else
                                 'disable
                                 RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                             End If
                         Else
                             'disable
@@ -255,13 +255,13 @@ Partial Public Class ZalriLiaHandler
                     Dim dupcodesecond As String = row("Codigo_unico_muestra").ToString
                     ' The column name contains a space and parentheses, so the Select expression
                     ' needs it in brackets.
-                    Dim resultsupp() As DataRow = e.Row.Table.Select(String.Format("Codigo_madre_muestra='{0}' and ([Tipo_muestra (N/B/D)]='DL' or [Tipo_muestra (N/B/D)]='DC') and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", dupcodesecond.Replace("'", "''"), row("Cas_Rn").ToString.Replace("'", "''"), row("Nombre_De_Método_Anl_De_Laboratorio").ToString.Replace("'", "''"), row("Total_O_Disuelto").ToString.Replace("'", "''")))
+                    Dim pairRows() As DataRow = e.Row.Table.Select(String.Format("Codigo_madre_muestra='{0}' and ([Tipo_muestra (N/B/D)]='DL' or [Tipo_muestra (N/B/D)]='DC') and Cas_Rn='{1}' and Nombre_De_Método_Anl_De_Laboratorio='{2}' and Total_O_Disuelto='{3}'", dupcodesecond.Replace("'", "''"), row("Cas_Rn").ToString.Replace("'", "''"), row("Nombre_De_Método_Anl_De_Laboratorio").ToString.Replace("'", "''"), row("Total_O_Disuelto").ToString.Replace("'", "''")))
                     '^^ "Lookup" for the other sample in the DUPLICATE PAIR...
-                    If resultsupp.Length > 0 Then
-                        If Double.TryParse(resultsupp(0)("Valor_Del_Resultado").ToString, dupsecondvalue) Then
-                            If row("Unidad_De_Resultado").ToString.ToUpper = resultsupp(0)("Unidad_De_Resultado").ToString.ToUpper Then
+                    If pairRows.Length > 0 Then
+                        If Double.TryParse(pairRows(0)("Valor_Del_Resultado").ToString, dupsecondvalue) Then
+                            If row("Unidad_De_Resultado").ToString.ToUpper = pairRows(0)("Unidad_De_Resultado").ToString.ToUpper Then
                                 UpdateCells_ERR04 = True
-                                DuplicateSample.Add(resultsupp(0)("Line"))
+                                DuplicateSample.Add(pairRows(0)("Line"))
                                 DuplicateSample.Add(row("Line"))
                                 UpdateCells_ERR04 = True
                                 ' Same formula as the duplicate-side branch; the operand order
@@ -271,23 +271,23 @@ Partial Public Class ZalriLiaHandler
                                     Err.Parse(e.Row.GetColumnError(e.Row.Table.Columns("Valor_Del_Resultado")))
                                     If Not Err.HasErrors(Err.ToString) Then
                                         AddError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                        AddError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                        AddError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                                     Else
                                         RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                        RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                        RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                                     End If
                                 Else
                                     RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                    RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                    RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                                 End If
                             Else
                                 RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                                RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                                RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                             End If
                         Else
                             'No Num. Value
                             RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
-                            RemoveError(resultsupp(0), resultsupp(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
+                            RemoveError(pairRows(0), pairRows(0).Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
                         End If
                     Else
                         'no Second Value
@@ -318,9 +318,9 @@ Partial Public Class ZalriLiaHandler
         End If
         TotalAndDissolved.Clear()
 
-        Dim _row As DataRow = e.Row
-        If Not _Efd.package.Connection Is Nothing AndAlso Not _row.IsNull("Codigo_unico_muestra") AndAlso Not _row.IsNull("cas_rn") AndAlso Not _row.IsNull("Valor_Del_Resultado") AndAlso Not _row.IsNull("Total_O_Disuelto") Then
-            Dim totalordissolved As String = _row("total_o_disuelto").ToString
+        Dim row As DataRow = e.Row
+        If Not _Efd.package.Connection Is Nothing AndAlso Not row.IsNull("Codigo_unico_muestra") AndAlso Not row.IsNull("cas_rn") AndAlso Not row.IsNull("Valor_Del_Resultado") AndAlso Not row.IsNull("Total_O_Disuelto") Then
+            Dim totalordissolved As String = row("total_o_disuelto").ToString
             Dim reversetotalordissolved As String = String.Empty
             Dim TotalValue As Double
             Dim DissolvedValue As Double
@@ -333,16 +333,16 @@ Partial Public Class ZalriLiaHandler
             End Select
             ' Line<> excludes the row itself. Line is inserted unquoted, so it must be numeric.
             ' The lookup runs on Resultados_de_Laboratorio, not on e.Row.Table.
-            Dim totalordissolved_rows() As DataRow = Resultados_de_Laboratorio.Select(String.Format("Codigo_unico_muestra='{0}' and cas_rn='{1}' and total_o_disuelto='{2}' and Line<>{3}", _row("Codigo_unico_muestra").ToString.Replace("'", "''"), _row("cas_rn").ToString.Replace("'", "''"), reversetotalordissolved, _row("Line")))
+            Dim totalordissolved_rows() As DataRow = Resultados_de_Laboratorio.Select(String.Format("Codigo_unico_muestra='{0}' and cas_rn='{1}' and total_o_disuelto='{2}' and Line<>{3}", row("Codigo_unico_muestra").ToString.Replace("'", "''"), row("cas_rn").ToString.Replace("'", "''"), reversetotalordissolved, row("Line")))
             If totalordissolved_rows.Length > 0 Then
                 Dim TotalRow As DataRow
                 Dim DissolvedRow As DataRow
                 Select Case reversetotalordissolved
                     Case "T"
-                        DissolvedRow = _row
+                        DissolvedRow = row
                         TotalRow = totalordissolved_rows(0)
                     Case "D"
-                        TotalRow = _row
+                        TotalRow = row
                         DissolvedRow = totalordissolved_rows(0)
                     Case Else
                         RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.TotalLessDissolved)
@@ -387,25 +387,25 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.TotalLessDissolved)
         End If
-        _row = Nothing
+        row = Nothing
     End Sub
 
     Private Sub ERR07(ByVal e As System.Data.DataColumnChangeEventArgs)
         Try
             Dim row As DataRow = e.Row
-            Dim AnalDate, SampledDate As DateTime
+            Dim AnalysisDate, SampledDate As DateTime
             ' Both dates go through DateTime.TryParse with the current culture. An unreadable
             ' date, or a CAS number that isn't in HoldingTimesCasRn, clears the flag.
-            If Not _Efd.package.Connection Is Nothing AndAlso Not row.IsNull("Cas_Rn") AndAlso HoldingTimesCasRn.ContainsKey(row("Cas_Rn").ToString.ToUpper) AndAlso DateTime.TryParse(row("fecha_de_análisis").ToString, AnalDate) AndAlso DateTime.TryParse(row("fecha_hora_de_muestreo").ToString, SampledDate) Then
+            If Not _Efd.package.Connection Is Nothing AndAlso Not row.IsNull("Cas_Rn") AndAlso HoldingTimesCasRn.ContainsKey(row("Cas_Rn").ToString.ToUpper) AndAlso DateTime.TryParse(row("fecha_de_análisis").ToString, AnalysisDate) AndAlso DateTime.TryParse(row("fecha_hora_de_muestreo").ToString, SampledDate) Then
                 ' The category is compared in upper case, so "metal" and "Metal" both select
                 ' METAL.
-                Dim valueCellRef As String = HoldingTimesCasRn(row("Cas_Rn").ToString.ToUpper).ToUpper
-                Select Case valueCellRef
+                Dim category As String = HoldingTimesCasRn(row("Cas_Rn").ToString.ToUpper).ToUpper
+                Select Case category
                     Case "METAL"
                         ' TotalDays is fractional: 180.5 days is flagged, while exactly 180 is
                         ' not. An analysis dated before sampling gives a negative span and is
                         ' never flagged.
-                        If AnalDate.Subtract(SampledDate).TotalDays > 180 Then
+                        If AnalysisDate.Subtract(SampledDate).TotalDays > 180 Then
                             Err.Parse(e.Row.GetColumnError(e.Row.Table.Columns("fecha_hora_de_muestreo")))
                             If Not Err.HasErrors(Err.ToString) Then
                                 ' The error is placed on the sampling date column, not on the
@@ -420,7 +420,7 @@ Partial Public Class ZalriLiaHandler
                     Case "NUTRIENT"
                         ' For example, a sample taken at 08:00 and analysed at 21:00 the next day
                         ' is 37 hours old and is flagged.
-                        If AnalDate.Subtract(SampledDate).TotalHours > 36 Then
+                        If AnalysisDate.Subtract(SampledDate).TotalHours > 36 Then
                             Err.Parse(e.Row.GetColumnError(e.Row.Table.Columns("fecha_hora_de_muestreo")))
                             If Not Err.HasErrors(Err.ToString) Then
                                 AddError(e.Row, e.Row.Table.Columns("fecha_hora_de_muestreo"), EarthSoft.EDP.EddErrors.HoldingTimeFailure)

@@ -5,14 +5,12 @@ Imports System.Collections.Generic
 Partial Public Class ZalriLiaHandler
     Inherits EddCustomHandler
 
-    Private d As EddCustomHandler.TestAlternateKey
-
     ' Agrega un error cuando el valor mínimo de aire a los 10m de profundidad es menor a -10 grados centígrados 
     Private Sub ERR18(ByVal e As System.Data.DataColumnChangeEventArgs)
         Dim row As DataRow = e.Row
-        Dim d As Double
+        Dim value As Double
         If Not row.IsNull("ATMin") Then
-            If Double.TryParse(row.Item("ATMin").ToString, d) AndAlso d < -10 Then
+            If Double.TryParse(row.Item("ATMin").ToString, value) AndAlso value < -10 Then
                 Err.Parse(e.Row.GetColumnError(e.Row.Table.Columns("ATMin")))
                 ' si no tiene agregado algún error, agrega error 
                 If Not Err.HasErrors(Err.ToString) Then
@@ -48,15 +46,15 @@ Partial Public Class ZalriLiaHandler
                 Dim datasetAux As DataSet
                 ' Single quotes are doubled so a value such as O'Brien stays one string literal in
                 ' the filter and in the query.
-                Dim dt() As DataRow = _Efd.Package.Tables("dt_location").Select(String.Format("facility_id={0} and sys_loc_code='{1}'", facid, LocationId.Replace("'", "''")))
+                Dim packageRows() As DataRow = _Efd.Package.Tables("dt_location").Select(String.Format("facility_id={0} and sys_loc_code='{1}'", facid, LocationId.Replace("'", "''")))
                 ' A match in the package table clears the error but does not end the check; the
                 ' database query below still runs and its result sets the final state.
-                If (dt.Length > 0) Then
+                If (packageRows.Length > 0) Then
                     RemoveError(e.Row, e.Column, EddErrors.Err2)
                 End If
-                Dim q As String = String.Format("select * from dt_location where facility_id = {1} and sys_loc_code = '{0}'", LocationId.Replace("'", "''"), facid)
+                Dim query As String = String.Format("select * from dt_location where facility_id = {1} and sys_loc_code = '{0}'", LocationId.Replace("'", "''"), facid)
                 datasetAux = New DataSet
-                _Efd.package.Connection.Fill(datasetAux, "location", q)
+                _Efd.package.Connection.Fill(datasetAux, "location", query)
                 If datasetAux.Tables("location").Rows.Count > 0 Then
                     RemoveError(e.Row, e.Column, EddErrors.Err2)
                     ' se agrega para no buscarla para la proxima fila
@@ -71,9 +69,9 @@ Partial Public Class ZalriLiaHandler
     ' Valida que el valor de ph en campo este en  el rango 0-14 
     Friend Sub ERR22(ByVal e As System.Data.DataColumnChangeEventArgs)
         Dim row As DataRow = e.Row
-        Dim d As Double
+        Dim value As Double
         If Not row.IsNull("pH_CAMPO") Then
-            If Double.TryParse(row.Item("pH_CAMPO").ToString, d) AndAlso (d < 0 OrElse d > 14) Then
+            If Double.TryParse(row.Item("pH_CAMPO").ToString, value) AndAlso (value < 0 OrElse value > 14) Then
                 AddError(e.Row, e.Row.Table.Columns("pH_CAMPO"), EddErrors.Err22)
             Else
                 RemoveError(e.Row, e.Row.Table.Columns("pH_CAMPO"), EddErrors.Err22)
@@ -111,12 +109,12 @@ Partial Public Class ZalriLiaHandler
     Friend Sub ERR25(ByVal e As System.Data.DataColumnChangeEventArgs)
 
         Dim row As DataRow = e.Row
-        Dim d As Double
+        Dim value As Double
 
         ' si el valor del resultado no esta vacío 
         If Not row.IsNull("valor_del_resultado") Then
             ' si el valor del resultado no es un double debe ponerse de toda formas error
-            If Not row.IsNull("valor_del_resultado") AndAlso Double.TryParse(row.Item("valor_del_resultado").ToString, d) Then
+            If Not row.IsNull("valor_del_resultado") AndAlso Double.TryParse(row.Item("valor_del_resultado").ToString, value) Then
                 RemoveError(e.Row, e.Row.Table.Columns("valor_del_resultado"), EddErrors.Err25)
             ElseIf Not row.IsNull("cas_rn") AndAlso textResults.Contains(row.Item("cas_rn").ToString.ToUpper) Then
                 RemoveError(e.Row, e.Row.Table.Columns("valor_del_resultado"), EddErrors.Err25)
@@ -207,14 +205,15 @@ Partial Public Class ZalriLiaHandler
     ' Samples en la base: existentes o nuevas que ya fueron validadas
 
     ''' <summary>
-    ''' Types listed in tipo skip the lookup and end with the error cleared, as do rows without a
-    ''' connection or sample code. Only samples found in the database are cached, so a missing code
-    ''' is queried again on each check. This check reports EddErrors.Err30.
+    ''' Types listed in SampleType_Not_In_Database skip the lookup and end with the error cleared,
+    ''' as do rows without a connection or sample code. Only samples found in the database are
+    ''' cached, so a missing code is queried again on each check. This check reports
+    ''' EddErrors.Err30.
     ''' </summary>
     Private Sub ERR31(ByVal e As System.Data.DataColumnChangeEventArgs)
         Dim row As DataRow = e.Row
         If Not _Efd.package.Connection Is Nothing AndAlso Not row.IsNull("Codigo_unico_muestra") Then
-            If row.IsNull("Tipo_muestra (N/B/D)") OrElse Not tipo.Contains(row.Item("Tipo_muestra (N/B/D)").ToString.ToUpper()) Then
+            If row.IsNull("Tipo_muestra (N/B/D)") OrElse Not SampleType_Not_In_Database.Contains(row.Item("Tipo_muestra (N/B/D)").ToString.ToUpper()) Then
                 Dim sampleCode As String = row.Item("Codigo_unico_muestra").ToString()
 
                 ' Ya existe en la lista auxiliar
@@ -242,10 +241,10 @@ Partial Public Class ZalriLiaHandler
     End Sub
 
     Private Function GetDatabaseSample(ByVal sample_code As String) As DataTable
-        Dim q As String = String.Format("select * from dt_sample where facility_id = {1} and sys_sample_code = '{0}'", sample_code.Replace("'", "''"), _Efd.package.Connection.FacilityId)
+        Dim query As String = String.Format("select * from dt_sample where facility_id = {1} and sys_sample_code = '{0}'", sample_code.Replace("'", "''"), _Efd.package.Connection.FacilityId)
         Dim datasetAux As New DataSet
 
-        _Efd.package.Connection.Fill(datasetAux, "sample", q)
+        _Efd.package.Connection.Fill(datasetAux, "sample", query)
         Return datasetAux.Tables("sample")
     End Function
 
@@ -255,7 +254,7 @@ Partial Public Class ZalriLiaHandler
         Dim row As DataRow = e.Row
 
         If Not _Efd.package.Connection Is Nothing AndAlso Not row.IsNull("Codigo_unico_muestra") Then
-            If row.IsNull("Tipo_muestra (N/B/D)") OrElse Not tipo.Contains(row.Item("Tipo_muestra (N/B/D)").ToString.ToUpper()) Then
+            If row.IsNull("Tipo_muestra (N/B/D)") OrElse Not SampleType_Not_In_Database.Contains(row.Item("Tipo_muestra (N/B/D)").ToString.ToUpper()) Then
                 Dim sampleCode As String = row.Item("Codigo_unico_muestra").ToString()
 
                 If _dbSamples.ContainsKey(sampleCode) Then
@@ -298,8 +297,8 @@ Partial Public Class ZalriLiaHandler
     ''' </summary>
     Private Function CompareSampleDates(ByVal eddRow As System.Data.DataRow, ByVal dbDate As Object) As Boolean
 
-        Dim dateF As DateTime ' timestamp de la db
-        Dim dateCustom As DateTime ' timestamp del SDG
+        Dim databaseDate As DateTime ' timestamp de la db
+        Dim eddDate As DateTime ' timestamp del SDG
 
         If eddRow.IsNull("fecha_hora_de_muestreo") Then
             Return (dbDate Is Nothing OrElse TypeOf dbDate Is System.DBNull)
@@ -307,12 +306,12 @@ Partial Public Class ZalriLiaHandler
             If dbDate Is Nothing OrElse TypeOf dbDate Is System.DBNull Then
                 Return False
             Else
-                If DateTime.TryParse(eddRow.Item("fecha_hora_de_muestreo").ToString, dateCustom) AndAlso DateTime.TryParse(dbDate.ToString(), dateF) Then
+                If DateTime.TryParse(eddRow.Item("fecha_hora_de_muestreo").ToString, eddDate) AndAlso DateTime.TryParse(dbDate.ToString(), databaseDate) Then
 
                     ' Quitarle los segundos a las fechas para compararlas
 
-                    Dim RowTimeWithoutSeconds As DateTime = New DateTime(dateCustom.Year, dateCustom.Month, dateCustom.Day, dateCustom.Hour, dateCustom.Minute, 0)
-                    Dim dbTimeWithoutSeconds As DateTime = New DateTime(dateF.Year, dateF.Month, dateF.Day, dateF.Hour, dateF.Minute, 0)
+                    Dim RowTimeWithoutSeconds As DateTime = New DateTime(eddDate.Year, eddDate.Month, eddDate.Day, eddDate.Hour, eddDate.Minute, 0)
+                    Dim dbTimeWithoutSeconds As DateTime = New DateTime(databaseDate.Year, databaseDate.Month, databaseDate.Day, databaseDate.Hour, databaseDate.Minute, 0)
 
                     Return RowTimeWithoutSeconds.CompareTo(dbTimeWithoutSeconds) = 0
                 Else
@@ -339,13 +338,13 @@ Partial Public Class ZalriLiaHandler
     ' Valida que la fecha de análisis sea mayor o igual a la de  muestreo 
     Private Sub ERR34(ByVal e As System.Data.DataColumnChangeEventArgs)
         Dim row As DataRow = e.Row
-        Dim AltDate As DateTime
-        Dim AnalsDate As DateTime
+        Dim SampledDate As DateTime
+        Dim AnalysisDate As DateTime
 
         If Not row.IsNull("fecha_hora_de_muestreo") AndAlso Not row.IsNull("fecha_de_análisis") Then
-            If DateTime.TryParse(row.Item("fecha_hora_de_muestreo").ToString, AltDate) AndAlso _
-               DateTime.TryParse(row.Item("fecha_de_análisis").ToString, AnalsDate) Then
-                If AnalsDate.Date.CompareTo(AltDate.Date) < 0 Then
+            If DateTime.TryParse(row.Item("fecha_hora_de_muestreo").ToString, SampledDate) AndAlso _
+               DateTime.TryParse(row.Item("fecha_de_análisis").ToString, AnalysisDate) Then
+                If AnalysisDate.Date.CompareTo(SampledDate.Date) < 0 Then
                     AddError(e.Row, e.Row.Table.Columns("fecha_de_análisis"), EddErrors.Err33)
                     Exit Sub
                 End If
@@ -390,22 +389,22 @@ Partial Public Class ZalriLiaHandler
     ' Checkear que los separadores de mil y decimales son correctos
     Private Sub ERR37(ByVal e As System.Data.DataColumnChangeEventArgs)
         Dim row As DataRow = e.Row
-        Dim d As Integer
-        Dim s As String
+        Dim decimalIndex As Integer
+        Dim text As String
 
         If TypeOf e.Column Is EddColumn AndAlso numericTypes.Contains(CType(e.Column, EddColumn).DefinedTypeCode) AndAlso Not row.IsNull(e.Column.ColumnName) Then
-            s = row.Item(e.Column.ColumnName).ToString
-            d = s.LastIndexOf(decimalSep)
+            text = row.Item(e.Column.ColumnName).ToString
+            decimalIndex = text.LastIndexOf(decimalSep)
 
-            If d < 0 Then
+            If decimalIndex < 0 Then
                 ' El valor es entero
-                d = s.Length
+                decimalIndex = text.Length
             End If
 
-            If s.Contains(thousandSep) Then
+            If text.Contains(thousandSep) Then
                 ' Hay separador de miles en el valor
                 ' Debe estar a la izquierda del separador decimal y a 3 dígitos de distancia
-                If d - s.LastIndexOf(thousandSep) - 1 <> 3 Then
+                If decimalIndex - text.LastIndexOf(thousandSep) - 1 <> 3 Then
                     AddError(e.Row, e.Column, EddErrors.Err36)
                     Exit Sub
                 End If

@@ -42,7 +42,7 @@ Partial Public Class ZalriLiaHandler
     Dim SampleType_For_Err27 As New List(Of String)
     Dim _dbLocations As New List(Of String)
     Dim _dbSamples As New Dictionary(Of String, Object)
-    Dim tipo As New List(Of String)
+    Dim SampleType_Not_In_Database As New List(Of String)
     ''' <summary>
     ''' Covers every built-in integral and floating-point TypeCode. Char and Boolean are left out.
     ''' </summary>
@@ -69,10 +69,10 @@ Partial Public Class ZalriLiaHandler
         SampleType_For_Err27.Add("DC")
         SampleType_For_Err27.Add("DL")
         SampleType_For_Err27.Add("T")
-        tipo.Add("BL")
-        tipo.Add("DL")
-        tipo.Add("CL")
-        tipo.Add("SL")
+        SampleType_Not_In_Database.Add("BL")
+        SampleType_Not_In_Database.Add("DL")
+        SampleType_Not_In_Database.Add("CL")
+        SampleType_Not_In_Database.Add("SL")
     End Sub
 
     ''' <summary>
@@ -115,17 +115,17 @@ Partial Public Class ZalriLiaHandler
 
             ' Each include is cast to XmlSchemaInclude. Any other kind of external schema throws,
             ' and the Catch below handles it.
-            For Each objXmIs As XmlSchemaObject In Efd.Schema.Includes
-                Dim xmIs As XmlSchemaInclude = DirectCast(objXmIs, XmlSchemaInclude)
+            For Each includeObject As XmlSchemaObject In Efd.Schema.Includes
+                Dim include As XmlSchemaInclude = DirectCast(includeObject, XmlSchemaInclude)
                 ' Only includes whose location contains "-enum" are read, case-insensitively.
-                If xmIs.SchemaLocation.ToLower().Contains("-enum") Then
-                    For Each objXs As XmlSchemaObject In xmIs.Schema.Items
+                If include.SchemaLocation.ToLower().Contains("-enum") Then
+                    For Each item As XmlSchemaObject In include.Schema.Items
                         ' Every item in those schemas must be a simple type, or the cast throws.
-                        Dim Xs As String = DirectCast(objXs, XmlSchemaSimpleType).Name
+                        Dim typeName As String = DirectCast(item, XmlSchemaSimpleType).Name
                         ' This name is matched case-sensitively. The lists below are matched in
                         ' lower case.
-                        If Xs = "action_levels" Then
-                            For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
+                        If typeName = "action_levels" Then
+                            For Each facet As XmlSchemaObject In CType(CType(item, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
                                 ' Only enumeration facets are used. Other facet kinds are skipped.
                                 If TypeOf facet Is XmlSchemaEnumerationFacet Then
                                     Dim action_level As String = CType(facet, XmlSchemaEnumerationFacet).Value.Trim()
@@ -144,10 +144,10 @@ Partial Public Class ZalriLiaHandler
                                     End If
                                 End If
                             Next
-                        ElseIf Xs.ToLower() = "charge_balance_cas_rn" Then
-                            For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
+                        ElseIf typeName.ToLower() = "charge_balance_cas_rn" Then
+                            For Each facet As XmlSchemaObject In CType(CType(item, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
                                 If TypeOf facet Is XmlSchemaEnumerationFacet Then
-                                    Dim Type As String = String.Empty
+                                    Dim kind As String = String.Empty
                                     Dim MolWeight As Double = 0
                                     ' Keys are trimmed and upper-cased, so lookups must use the
                                     ' same form.
@@ -160,13 +160,13 @@ Partial Public Class ZalriLiaHandler
                                             ' the current culture.
                                             MolWeight = Double.Parse(att.Value, CultureInfo.InvariantCulture)
                                         ElseIf localname = "anion_or_cation" Then
-                                            Type = att.Value
+                                            kind = att.Value
                                         End If
                                     Next
                                     ' The kind is matched case-insensitively. Facets that are
                                     ' neither anion nor cation are dropped. A repeated cas_rn
                                     ' makes Add throw, which ends the whole load.
-                                    Select Case Type.ToLower()
+                                    Select Case kind.ToLower()
                                         Case "anion"
                                             ' CInt rounds half to even, so 35.45 gives 35, 22.5
                                             ' gives 22 and 23.5 gives 24.
@@ -176,20 +176,20 @@ Partial Public Class ZalriLiaHandler
                                     End Select
                                 End If
                             Next
-                        ElseIf Xs.ToLower() = "holding_times_cas_rn" Then
-                            For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
+                        ElseIf typeName.ToLower() = "holding_times_cas_rn" Then
+                            For Each facet As XmlSchemaObject In CType(CType(item, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
                                 If TypeOf facet Is XmlSchemaEnumerationFacet Then
-                                    Dim Type As String = String.Empty
+                                    Dim kind As String = String.Empty
                                     Dim cas_rn = CType(facet, XmlSchemaEnumerationFacet).Value.Trim().ToUpper()
                                     If cas_rn.Length = 0 Then Continue For
                                     For Each att As XmlAttribute In If(CType(facet, XmlSchemaEnumerationFacet).UnhandledAttributes, New XmlAttribute() {})
                                         If att.LocalName.ToLower() = "metal_or_nutrient" Then
-                                            Type = att.Value
+                                            kind = att.Value
                                         End If
                                     Next
                                     ' Facets that are neither metal nor nutrient are dropped. A
                                     ' repeated cas_rn throws here as well.
-                                    Select Case Type.ToLower()
+                                    Select Case kind.ToLower()
                                         Case "metal"
                                             HoldingTimesCasRn.Add(cas_rn, "METAL")
                                         Case "nutrient"
@@ -197,8 +197,8 @@ Partial Public Class ZalriLiaHandler
                                     End Select
                                 End If
                             Next
-                        ElseIf Xs.ToLower() = "cas_rn_for_text_results" Then
-                            For Each facet As XmlSchemaObject In CType(CType(objXs, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
+                        ElseIf typeName.ToLower() = "cas_rn_for_text_results" Then
+                            For Each facet As XmlSchemaObject In CType(CType(item, XmlSchemaSimpleType).Content, XmlSchemaSimpleTypeRestriction).Facets
                                 If TypeOf facet Is XmlSchemaEnumerationFacet Then
                                     Dim cas_rn = CType(facet, XmlSchemaEnumerationFacet).Value.Trim().ToUpper()
                                     ' Unlike the dictionaries, repeats are skipped here instead of
