@@ -143,7 +143,6 @@ Partial Public Class ZalriLiaHandler
             ' instead of reaching the caller.
             RemoveError(e.Row, e.Row.Table.Columns("valor_del_resultado"), EarthSoft.EDP.EddErrors.WarningLevelExceeded)
         End Try
-        row = Nothing
     End Sub
 
     ''' <summary>
@@ -164,7 +163,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("Indicador_De_Detección"), EarthSoft.EDP.EddErrors.BlankResults)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR04(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -202,7 +200,6 @@ Partial Public Class ZalriLiaHandler
                                     UpdateCells_ERR04 = True
                                     DuplicateSample.Add(pairRows(0)("Line"))
                                     DuplicateSample.Add(row("Line"))
-                                    UpdateCells_ERR04 = True
                                     ' Relative difference as a percentage of the pair's sum. For
                                     ' example, 10 and 14 give 4 / 24 * 100 = 16.7, which is
                                     ' flagged, while 10 and 13 give 13.0, which is not. When both
@@ -263,7 +260,6 @@ Partial Public Class ZalriLiaHandler
                                 UpdateCells_ERR04 = True
                                 DuplicateSample.Add(pairRows(0)("Line"))
                                 DuplicateSample.Add(row("Line"))
-                                UpdateCells_ERR04 = True
                                 ' Same formula as the duplicate-side branch; the operand order
                                 ' doesn't matter because of Math.Abs.
                                 Dim RPD As Double = Math.Abs(dupprimvalue - dupsecondvalue) / (dupprimvalue + dupsecondvalue) * 100
@@ -300,7 +296,6 @@ Partial Public Class ZalriLiaHandler
             Else
                 RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
             End If
-            row = Nothing
         Catch ex As Exception
             'disable
             RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.DuplicateSample)
@@ -387,7 +382,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("Valor_Del_Resultado"), EarthSoft.EDP.EddErrors.TotalLessDissolved)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR07(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -436,7 +430,6 @@ Partial Public Class ZalriLiaHandler
             Else
                 RemoveError(e.Row, e.Row.Table.Columns("fecha_hora_de_muestreo"), EarthSoft.EDP.EddErrors.HoldingTimeFailure)
             End If
-            row = Nothing
         Catch ex As Exception
             RemoveError(e.Row, e.Row.Table.Columns("fecha_hora_de_muestreo"), EarthSoft.EDP.EddErrors.HoldingTimeFailure)
         End Try
@@ -456,7 +449,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("WS"), EarthSoft.EDP.EddErrors.NegativeValueInvalid)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR09(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -476,7 +468,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("WD"), EarthSoft.EDP.EddErrors.WindDirectionInvalid)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR10(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -503,7 +494,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Column, EarthSoft.EDP.EddErrors.ValueOutOfRange)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR11(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -523,7 +513,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("RH"), EarthSoft.EDP.EddErrors.HumidityOutOfRange)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR12(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -548,7 +537,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("BP"), EarthSoft.EDP.EddErrors.PressureOutOfRange)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR13(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -565,7 +553,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("RN"), EarthSoft.EDP.EddErrors.NegativeRainfall)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR14(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -580,7 +567,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("RNacc"), EarthSoft.EDP.EddErrors.NegativeAccumulatedRainfall)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR15(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -595,7 +581,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("WSMax"), EarthSoft.EDP.EddErrors.NegativeMaxWindSpeed)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR16(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -610,7 +595,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("WSMin"), EarthSoft.EDP.EddErrors.NegativeMinWindSpeed)
         End If
-        row = Nothing
     End Sub
 
     Private Sub ERR17(ByVal e As System.Data.DataColumnChangeEventArgs)
@@ -631,7 +615,6 @@ Partial Public Class ZalriLiaHandler
         Else
             RemoveError(e.Row, e.Row.Table.Columns("ATMax"), EarthSoft.EDP.EddErrors.MaxTemperatureExceeded)
         End If
-        row = Nothing
     End Sub
 
 End Class

@@ -567,7 +567,6 @@ Partial Public Class ZalriLiaHandler
 		Catch ex As Exception
 			RemoveError(e.Row, e.Row.Table.Columns(resultCol), EddErrors.ERR21)
 		End Try
-		row = Nothing
 	End Sub
 
 #End Region
